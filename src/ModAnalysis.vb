@@ -12,6 +12,8 @@ Module ModAnalysis
     Public g_frmResultGrid2 As frmResultGrid2
     Public g_frmResultGraph As frmResultGraph
     Public g_message As String
+    Public g_label As String = "#"
+    Public g_missing As String = "."
 
     Public g_rowcoldisp As Integer, g_newfile As Integer
     Public g_editchange As Integer, g_teditchange As Integer

@@ -1,6 +1,16 @@
 Module Stat
 
     '<共通>
+    Public Const DO_ENABLE As Integer = 0
+    Public Const STORED_ONLY As Integer = 1
+    Public Const STORED_FILL As Integer = 2
+    Public Const STORED_ALL As Integer = 3
+    Public Const STORED_AVERAGE_ROW As Integer = 4
+    Public Const STATISTIC_MODE As Integer = 5
+    Public Const STATISTIC_RESET As Integer = 6
+    Public Const MISSINGDATA_NORMAL As Integer = 0
+    Public Const MISSINGDATA_IGNORE As Integer = 1
+    Public Const MISSINGDATA_REIGNORE As Integer = 2
     Public gs_missing As Integer                '欠損値データの有無
     Public gs_signif As Integer                 '有意検定を行うか
     Public gs_sigvalue As Double                '有意水準

@@ -11,6 +11,9 @@ Module Mutil
     ''' Sentinel result; callers compare returned values against it.
     ''' </summary>
     Public Const G_DATAERROR As Double = -9.99999999E+99
+    Public Const DUMMY_DOUBLE As Double = G_DATAERROR
+    Public Const FUNCTION_SUCCEED As Integer = 0
+    Public Const FUNCTION_ERR As Integer = 1
     Public Const G_ERROR As Double = 0.000000000001
     Public Const G_PINUMBER As Double = 3.14159265359
     Public Const G_ENUMBER As Double = 2.718281828459 '自然対数の底
