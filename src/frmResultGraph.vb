@@ -374,7 +374,7 @@ pctGraph_Paint_Error:
 		' Refresh paints synchronously, so pctGraph.Image holds the current chart before it is put
 		' on the clipboard.
 		copymode = 1
-		Me.Refresh()
+		pctGraph.Refresh()
 
 		Clipboard.SetDataObject(pctGraph.Image)
 	End Sub
@@ -404,7 +404,7 @@ pctGraph_Paint_Error:
 
 	Private Sub PrintDocument1_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
 		copymode = 1
-		Me.Refresh()
+		pctGraph.Refresh()
 		' The chart is redrawn into the bitmap for each printed page and placed at the top-left
 		' margin.
 		e.Graphics.DrawImage(pctGraph.Image, PageSetting.Margins.Left, PageSetting.Margins.Top)
@@ -441,7 +441,7 @@ pctGraph_Paint_Error:
 
 		' Redraws into the bitmap before the dialog opens, so the saved image matches the window.
 		copymode = 1
-		Me.Refresh()
+		pctGraph.Refresh()
 		SaveFileDialog1.Filter = "ビットマップファイル(*.bmp)|*.bmp|すべてのファイル(*.*)|*.*"
 		' ダイアログを表示する
 		Dim stfile As String
