@@ -1740,6 +1740,8 @@ chk_out:
         iflag = 0
 
         st = zentohan(st)
+        ' Every line ends in CR LF, whichever of the two the text box gave.
+        st = Replace(Replace(st, vbCrLf, vbLf), vbLf, vbCrLf)
         ' A line ending in a backslash is joined to the next before lines are split, so both form
         ' one paragraph.
         st = connect_paragraph(st)
@@ -1765,7 +1767,8 @@ chk_out:
         ns = InStr(1, st, vbLf, CompareMethod.Binary)
         st3 = SLeft(st, 1)
         Do While ns > 0
-            st2 = SLeft(st, ns - 1)
+            ' The line without its CR LF.
+            st2 = SLeft(st, ns - 2)
 
             If st3 = "#" Or st3 = "@" Or st3 = "%" Then
                 If st3 = "@" Then
