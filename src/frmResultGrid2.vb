@@ -543,4 +543,12 @@ gref:
         End If
 
     End Sub
+
+    ' Under Mono a click on a header raises no CellClick, so the hit test hands it on.
+    Private Sub grdData_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles grdData.MouseClick
+        Dim hit As DataGridView.HitTestInfo = grdData.HitTest(e.X, e.Y)
+        If hit.Type = DataGridViewHitTestType.RowHeader Or hit.Type = DataGridViewHitTestType.ColumnHeader Then
+            grdData_CellClick(sender, New DataGridViewCellEventArgs(hit.ColumnIndex, hit.RowIndex))
+        End If
+    End Sub
 End Class
