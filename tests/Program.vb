@@ -85,12 +85,12 @@ Public MustInherit Class UiTest
                  End Sub)
     End Sub
 
-    ''' <summary>True where a picture holds the histogram's bars (g_color(9)).</summary>
-    Protected Shared Function ShowsBars(ByVal img As Image) As Boolean
+    ''' <summary>True where a picture holds a colour: g_color(9) for the histogram's bars, g_color(3) for its line.</summary>
+    Protected Shared Function Shows(ByVal img As Image, ByVal colour As Color) As Boolean
         Dim bmp As New Bitmap(img)
-        For x = 0 To bmp.Width - 1 Step 2
-            For y = 0 To bmp.Height - 1 Step 2
-                If bmp.GetPixel(x, y).ToArgb() = g_color(9).ToArgb() Then Return True
+        For x = 0 To bmp.Width - 1
+            For y = 0 To bmp.Height - 1
+                If bmp.GetPixel(x, y).ToArgb() = colour.ToArgb() Then Return True
             Next
         Next
         Return False
