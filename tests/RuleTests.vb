@@ -35,13 +35,13 @@ Public Class RuleTests
 
     <Fact>
     Public Sub Sentences_EndAtMarksBeforeCapitalsButNotAfterAbbreviations()
-        Dim cases = {
-            ({"Mr. Smith came. He left."}, {"Mr. Smith came.", "He left."}),
-            ({"Is it? yes it is! Go now."}, {"Is it? yes it is!", "Go now."}),
-            ({"He said ""Stop."" Then he left."}, {"He said ""Stop.""", "Then he left."}),
-            ({"One  two"}, {"One", "two"})}
+        Dim cases As (String, String())() = {
+            ("Mr. Smith came. He left.", {"Mr. Smith came.", "He left."}),
+            ("Is it? yes it is! Go now.", {"Is it? yes it is!", "Go now."}),
+            ("He said ""Stop."" Then he left.", {"He said ""Stop.""", "Then he left."}),
+            ("One  two", {"One", "two"})}
         For Each c In cases
-            separate_paragraph(c.Item1(0))
+            separate_paragraph(c.Item1)
             separate_sentence()
             Assert.Equal(c.Item2, g_sentence)
         Next
