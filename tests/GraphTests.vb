@@ -25,17 +25,18 @@ Public Class GraphTests
         Next
         Assert.Equal(20, Enumerable.Range(1, 7).Sum(Function(i) CInt(g_resgraphdata(i, 1))))
         Assert.StartsWith("Histogram Year:2 ", graph.Text)
-        Assert.True(Shows(Picture(), g_color(9)))
-        Assert.True(Shows(Picture(), g_color(3)))
+        Dim pic = Picture()
+        Assert.True(Shows(pic, g_color(9)))
+        Assert.True(Shows(pic, g_color(3)))
     End Sub
 
     <Fact>
     Public Sub YearUpAndDown_MoveTheLineWithinOneToFive()
-        Dim year2 = Picture()
+        Dim middle = Function(pic As Bitmap) Enumerable.Range(0, pic.Width).Select(Function(x) pic.GetPixel(x, pic.Height \ 2).ToArgb()).ToList()
+        Dim year2 = middle(Picture())
         graph.M_YUp.PerformClick()
         Assert.StartsWith("Histogram Year:3 ", graph.Text)
-        Assert.NotEqual(Enumerable.Range(0, year2.Width).Select(Function(x) year2.GetPixel(x, year2.Height \ 2).ToArgb()),
-                        Enumerable.Range(0, year2.Width).Select(Function(x) Picture().GetPixel(x, year2.Height \ 2).ToArgb()))
+        Assert.NotEqual(year2, middle(Picture()))
         For n = 1 To 3
             graph.M_YUp.PerformClick()
         Next
