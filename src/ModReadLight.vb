@@ -1076,7 +1076,8 @@ err_:
 
             nc = 0
 
-            If st3 = "" Or SLeft(st3, 1) = "#" Then GoTo no_regist
+            ' A blank line is the lone trailing space by now.
+            If st3 = " " Or SLeft(st3, 1) = "#" Then GoTo no_regist
 
             ns1 = InStr(1, st3, ",", CompareMethod.Binary)
             If ns1 > 0 Then
@@ -1434,7 +1435,8 @@ chk_out:
                 If sno >= 4 Then
                     n = 0
                 ElseIf st = "." Then
-                    n = 0
+                    ' Returned at once: the digit branch below would count the period as 1.
+                    Return 0
                 Else
                     n = 1
                 End If
@@ -2145,13 +2147,13 @@ err_:
             Next
         Next
 
-        ' Words still at G_DIFF whose first character is a capital A through Y get G_PNDIFF
+        ' Words still at G_DIFF whose first character is a capital A through Z get G_PNDIFF
         ' instead.
         For nsent = 0 To g_nsent - 1
             For nw = 0 To g_snword(nsent) - 1
                 If g_difficult(nsent, nw) = G_DIFF And g_word(nsent, nw) <> "" Then
                     sno = Asc(SLeft(g_word(nsent, nw), 1))
-                    If sno >= 65 And sno < 90 Then g_difficult(nsent, nw) = G_PNDIFF
+                    If sno >= 65 And sno <= 90 Then g_difficult(nsent, nw) = G_PNDIFF
 
                 End If
             Next nw
