@@ -63,12 +63,12 @@ Friend Class frmResultGrid2
             grdData.Columns(n).SortMode = DataGridViewColumnSortMode.Programmatic
         Next n
 
-        grdData.Top = 0
+        grdData.Top = MenuStrip1.Height
 
         grdData.Left = 0
 
         grdData.Width = Me.ClientRectangle.Width
-        grdData.Height = Me.ClientRectangle.Height
+        grdData.Height = Me.ClientRectangle.Height - MenuStrip1.Height
 
 gref:
     End Sub
@@ -145,11 +145,11 @@ gref:
 
         Dim width As Integer
         Dim col As Integer
-        If g_loadedit = 1 Then
+        If g_loadedit = 1 And grdData.ColumnCount > 5 Then
 
-            ' Once g_loadedit is 1, columns 0 to 5 must exist. Column 5 takes the remaining width:
-            ' with row headers of 40, five columns of 72 and a grid 600 wide, it gets 600 - (400 +
-            ' 20) = 180.
+            ' Only a grid with columns 0 to 5, as Load makes it, is sized. Column 5 takes the
+            ' remaining width: with row headers of 40, five columns of 72 and a grid 600 wide, it
+            ' gets 600 - (400 + 20) = 180.
             width = grdData.RowHeadersWidth
 
             For col = 0 To 4
@@ -317,14 +317,15 @@ gref:
             Next nrow
         Next row
 
+        ' The old column headers become the row headers, the old row headers the column headers.
         For nrow = 1 To col
-            grdData.Columns(nrow - 1).HeaderCell.Value = row1(0, nrow)
+            grdData.Rows(nrow - 1).HeaderCell.Value = row1(0, nrow)
         Next nrow
 
         For row = 1 To ncol
-            grdData.Rows(row - 1).HeaderCell.Value = row1(row, 0)
+            grdData.Columns(row - 1).HeaderCell.Value = row1(row, 0)
             For nrow = 1 To col
-                grdData.Item(nrow - 1, row - 1).Value = rowtmp(row, nrow)
+                grdData.Item(row - 1, nrow - 1).Value = rowtmp(row, nrow)
             Next nrow
         Next row
 
@@ -389,6 +390,8 @@ gref:
             ' the top.
             StrPrint = dgv_gridtotext(grdData)
         End If
+        fnt.Dispose()
+        sf.Dispose()
     End Sub
 
     Private Sub M_F_PSetup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles M_F_PSetup.Click
