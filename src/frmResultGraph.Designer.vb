@@ -91,7 +91,7 @@ Partial Class frmResultGraph
         Me.M_File.DropDownItems.AddRange(New System.Windows.Forms.ToolStripItem() {Me.M_F_Save, Me.ToolStripSeparator1, Me.M_F_PSetup, Me.M_F_Print, Me.ToolStripSeparator2, Me.M_F_eXit})
         Me.M_File.Name = "M_File"
         Me.M_File.Size = New System.Drawing.Size(57, 22)
-        Me.M_File.Text = "File(&E)"
+        Me.M_File.Text = "File(&F)"
         '
         'M_F_Save
         '

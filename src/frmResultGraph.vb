@@ -331,6 +331,7 @@ StatGraph_Load_error:
 
 	Sub frmResultGraph_Resize(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Resize
 		On Error GoTo PrintForm_Error
+		If Not IsNothing(myfont) Then myfont.Dispose()
 		myfont = New System.Drawing.Font(font_name, font_size, font_style)
 		pctGraph.Left = 0
 		pctGraph.Top = MenuStrip1.Height
@@ -360,11 +361,14 @@ PrintForm_Error:
 		End If
 		Dim Br As System.Drawing.Brush = New System.Drawing.SolidBrush(System.Drawing.Color.White)
 		gimage.FillRectangle(Br, 0, 0, pctGraph.Width, pctGraph.Height)
+		Br.Dispose()
 		Dim nstat As Integer
 		nstat = disp_histgram()
 		If nstat = 1 Then
 		Else
 		End If
+		' The bitmap's Graphics is released once drawn; the PictureBox owns e.Graphics.
+		If Not gimage Is e.Graphics Then gimage.Dispose()
 
 		Exit Sub
 

@@ -200,6 +200,8 @@ Friend Class frmResultText
             '次のページでの PrintPage イベントは発生しない
             StrPrint = txtData.Text
         End If
+        printFont.Dispose()
+        strFormat.Dispose()
     End Sub
 
     Private Sub M_F_PSetup_Click(ByVal sender As Object, ByVal e As EventArgs) Handles M_F_PSetup.Click
