@@ -704,7 +704,7 @@ Err_:
         obs = 0
 
         ' The means count only sentences with scalc = 1 that are neither empty nor a lone vbCr. If
-        ' none qualify, the means from the previous run are kept.
+        ' none qualify, the mean shown is 0.
         For i = 0 To g_nsent - 1
             If scalc(i) = 1 And g_sentence(i) <> "" And g_sentence(i) <> vbCr Then
 
@@ -722,6 +722,8 @@ Err_:
             mean_myval = s_my / obs
             mean_feval = s_f / obs
             mean_fkeval = s_fk / obs
+        Else
+            mean_myval = 0
         End If
 
     End Function
