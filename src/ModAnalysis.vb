@@ -157,7 +157,7 @@ error_exit:
         gridtotext = st
         Exit Function
 error_exit:
-        st = ""
+        gridtotext = ""
     End Function
 
     ''' <summary>
@@ -253,6 +253,6 @@ error_exit:
         dgv_gridtotext = st
         Exit Function
 error_exit:
-        st = ""
+        dgv_gridtotext = ""
     End Function
 End Module
