@@ -432,9 +432,9 @@ ErrorHandler:
         ' Holds up to 101 distinct values.
         ReDim part(100)
 
-        Dim rownum As Integer = g_rgridrow - 1
+        Dim rownum As Integer = g_rgridrow
         Dim no As Integer = 0
-        ' Reads grid rows 1 to g_rgridrow-1 of column obs and skips blank and missing cells.
+        ' Reads grid rows 1 to g_rgridrow of column obs and skips blank and missing cells.
         For i = 0 To rownum - 1
             matched = 0
             Dim category As String = g_rgriddata(i + 1, obs)

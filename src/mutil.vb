@@ -46,12 +46,12 @@ Module Mutil
         End If
         ' Only whole and half-whole x are handled. The routine starts from Γ(1) = 1 or Γ(1/2) = √π
         ' and multiplies by x - 1, x - 2, … while the factor stays above g_err0. x = 4 gives 3·2·1
-        ' = 6, and x = 2.5 gives 1.5·0.5·√π ≈ 1.329. Fractional parts above 0.5 + g_err0 return
+        ' = 6, and x = 2.5 gives 1.5·0.5·√π ≈ 1.329. Other fractional parts, such as 0.3, return
         ' G_DATAERROR.
         i = x - Int(x)
         If i = 0 Then
             ki = 1#
-        ElseIf i <= 0.5 + g_err0 And i >= g_err0 Then
+        ElseIf i <= 0.5 + g_err0 And i >= 0.5 - g_err0 Then
             ki = 1.7724538509055743
         Else
             gamma = G_DATAERROR
