@@ -19,7 +19,7 @@ Public Class RuleTests
 
     <Fact>
     Public Sub Paragraphs_SkipHashLinesTakeGradesKeepPercentApartAndJoinBackslashLines()
-        Assert.Equal(0, separate_paragraph("The dog went." & vbCrLf & "#note" & vbCrLf & "@3" & vbCrLf &
+        Assert.Equal(0, separate_paragraph("The dog went." & vbCrLf & vbCrLf & "#note" & vbCrLf & "@3" & vbCrLf &
                                            "We can not \" & vbLf & "go on." & vbLf & vbLf & "%I looked."))
         Assert.Equal({"The dog went.", "We can not go on.", "% I looked."}, g_paragraph)
         Assert.Equal({7.0, 3.0, 3.0}, pgrade)
