@@ -1908,7 +1908,7 @@ Line_re:
         If n2 = 1 Then
 
             st2 = Mid(st, n1 + 1, 1)
-            If Not (Asc(st2) >= 65 And Asc(st2) <= 90) Then GoTo goto1
+            If Not (Asc(st2) >= 65 And Asc(st2) <= 90) Then GoTo period_break
 
             ' The word before the period is taken from the last space, so it includes the period
             ' itself: list entries must be stored lowercase with their period, in the form "mr.".
@@ -1927,14 +1927,14 @@ Line_re:
                 End If
             Next snn
 
-            If n = 0 Then GoTo goto1
+            If n = 0 Then GoTo period_break
 
             ' An abbreviation is not a break: searching restarts after its space and all
             ' candidates are found again from there.
             n4 = n1 + 1
             GoTo Line_re
 
-goto1:
+period_break:
 
         End If
 

@@ -111,7 +111,7 @@ ErrorHandler:
         If mode = 1 Then
             For i = 1 To g_rgridrow
                 ' Rows whose name begins with g_label are skipped in modes 1, 2 and 4.
-                If SLeft(g_rgriddata(i, 0), 1) = g_label Then GoTo gggg
+                If SLeft(g_rgriddata(i, 0), 1) = g_label Then GoTo next_row1
                 yes = True
                 For j = 0 To gs_varnumber - 1
                     tmp = gs_vardata(j)
@@ -128,11 +128,11 @@ ErrorHandler:
                     ' row(0) was just incremented, so this names the record stored in this pass.
                     gs_recname1(row(0) - 1) = g_rgriddata(i, 0)
                 End If
-gggg:
+next_row1:
             Next i
         ElseIf mode = 2 Then
             For i = 1 To g_rgridrow
-                If SLeft(g_rgriddata(i, 0), 1) = g_label Then GoTo gggg2
+                If SLeft(g_rgriddata(i, 0), 1) = g_label Then GoTo next_row2
                 ' Mode 2 packs each variable on its own, so record counts can differ between
                 ' columns, and gs_recname1 is not filled.
                 For j = 0 To gs_varnumber - 1
@@ -142,7 +142,7 @@ gggg:
                         row(j) = row(j) + 1
                     End If
                 Next j
-gggg2:
+next_row2:
             Next i
         ElseIf mode = 3 Then
             For i = 1 To g_rgridrow
@@ -162,7 +162,7 @@ gggg2:
             Next i
         ElseIf mode = 4 Then
             For i = 1 To g_rgridrow
-                If SLeft(g_rgriddata(i, 0), 1) = g_label Then GoTo gggg3
+                If SLeft(g_rgriddata(i, 0), 1) = g_label Then GoTo next_row3
                 yes = True
                 ' Only the first selected variable, the key, decides whether a row is kept. The
                 ' other cells are copied even when blank or equal to g_missing, and stat_resetdata
@@ -177,7 +177,7 @@ gggg2:
                     Next j
                     gs_recname1(row(0) - 1) = g_rgriddata(i, 0)
                 End If
-gggg3:
+next_row3:
             Next i
         End If
 

@@ -309,14 +309,14 @@ Err_:
         ' The histogram is only drawn when the grid has at least 20 sentence rows. Smaller texts
         ' show the table alone.
         If g_rgridrow - 2 < 20 Then
-            GoTo skippp
+            GoTo skip_histogram
         End If
 
 
         If set_histogram() = 1 Then
             GoTo Err_
         End If
-skippp:
+skip_histogram:
 
         txtResult.Text = Format(mean_myval, "0.00")
 

@@ -293,7 +293,7 @@ disp_error:
 		gtextwidth = amed
 	End Function
 	Private Sub frmResultGraph_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-		On Error GoTo StatGraph_Load_error
+		On Error GoTo frmResultGraph_Load_Error
 		copymode = 0
 		ReDim gs_first(1), gs_last(1), gs_width(1)
 		gs_axismode = 0
@@ -326,11 +326,11 @@ disp_error:
 		Me.Focus()
 		Exit Sub
 
-StatGraph_Load_error: 
+frmResultGraph_Load_Error: 
 	End Sub
 
 	Sub frmResultGraph_Resize(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Resize
-		On Error GoTo PrintForm_Error
+		On Error GoTo frmResultGraph_Resize_Error
 		If Not IsNothing(myfont) Then myfont.Dispose()
 		myfont = New System.Drawing.Font(font_name, font_size, font_style)
 		pctGraph.Left = 0
@@ -345,7 +345,7 @@ StatGraph_Load_error:
 		Me.Refresh()
 		Exit Sub
 
-PrintForm_Error: 
+frmResultGraph_Resize_Error: 
 	End Sub
 	Private Sub pctGraph_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pctGraph.Paint
 		On Error GoTo pctGraph_Paint_Error
