@@ -1333,7 +1333,7 @@ err_:
 
 chk_out:
         ' Sentinel for a failed conversion.
-        chk_styear = -9.99999999E+99
+        chk_styear = G_DATAERROR
 
     End Function
     Public Function chk_space(ByRef st As String) As Integer

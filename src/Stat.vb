@@ -801,7 +801,7 @@ ErrorHandler:
 
         Dim a, b, c As Double
         a = dmax - dmin
-        If a <= 0.000000000001 Then
+        If a <= G_ERROR Then
             b = 1.0
             c = 1.0
         Else

@@ -130,11 +130,11 @@ Friend Class frmResultGraph
 		xdisp = gs_div
 		ydisp = cmax
 		If gs_axismode = 1 Then
-			' The value -9.99999999E+99 marks an axis setting that has not been entered.
-			If gs_width(1) <> -9.99999999E+99 Then
+			' G_DATAERROR marks an axis setting that has not been entered.
+			If gs_width(1) <> G_DATAERROR Then
 				xdisp = gs_width(1)
 			End If
-			If gs_last(1) <> -9.99999999E+99 Then
+			If gs_last(1) <> G_DATAERROR Then
 				' The stored top is already a whole number of steps. Taking 2 * g_err0 off keeps
 				' the loop below from adding one more step on each repaint.
 				ydisp = gs_last(1) - 2 * g_err0

@@ -520,7 +520,7 @@ gref:
                 If IsNumeric(g_rgriddata(row, col)) Then
                     ' A value equal to this constant is shown as an empty cell. Non-numeric values
                     ' are left untouched.
-                    If g_rgriddata(row, col) = -9.99999999E+99 Then
+                    If g_rgriddata(row, col) = G_DATAERROR Then
                         grdData.Item(col - 1, row - 1).Value = ""
                     Else
                         grdData.Item(col - 1, row - 1).Value = Format(CDbl(g_rgriddata(row, col)), st)
