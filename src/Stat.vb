@@ -809,7 +809,7 @@ ErrorHandler:
             ' range of 37 gives b = 2 and c = 0.37, unless g_err0 moves the logarithm past an
             ' integer.
             b = Int(Math.Log(a) / Math.Log(10) - g_err0) + 1.0
-            c = CDbl(a) / 10 ^ b
+            c = a / 10 ^ b
         End If
         ' For a = 37, c = 0.37 gives a step of 0.1*100 = 10. For a = 15, c = 0.15 gives 0.02*100 =
         ' 2. Any c at or below 0.2 is taken by the first test.
@@ -861,13 +861,13 @@ ErrorHandler:
         a = Math.Abs(dmax - dmin)
         ' Aims for about the square root of the count as the number of bins, capped at 30. For
         ' example, 100 values give 10 bins.
-        b = (CDbl(dnum)) ^ 0.5
+        b = dnum ^ 0.5
         If b > 30 Then
             b = 30
         End If
-        c = CDbl(a) / b
+        c = a / b
         d = Int(Math.Log(c) / Math.Log(10) - g_err0) + 1.0
-        e = CDbl(a) / 10 ^ d
+        e = a / 10 ^ d
         ' e is the whole range over 10^d, not the bin width c. The step is half a power of ten
         ' only when e is at most 2.
         If e <= 2.0 Then

@@ -354,7 +354,7 @@ frmResultGraph_Resize_Error:
 		' When copymode is 1, this paint goes into a new bitmap set as pctGraph.Image instead of
 		' the screen. It is then cleared, so only the one paint goes to the bitmap.
 		If copymode = 1 Then
-			mybitmap = New System.Drawing.Bitmap(CInt(pctGraph.Width), CInt(pctGraph.Height))
+			mybitmap = New System.Drawing.Bitmap(pctGraph.Width, pctGraph.Height)
 			pctGraph.Image = mybitmap
 			gimage = System.Drawing.Graphics.FromImage(pctGraph.Image)
 			copymode = 0

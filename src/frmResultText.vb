@@ -165,7 +165,7 @@ Friend Class frmResultText
             e.MarginBounds.Left,
             e.MarginBounds.Top,
             e.MarginBounds.Width,
-            CInt(e.MarginBounds.Height))
+            e.MarginBounds.Height)
 
         '印刷可能範囲(印刷に使用可能な範囲)
         area = New SizeF(
