@@ -584,7 +584,7 @@ Module ModReadLight
     ''' </summary>
     Public Function sep_unit(ByVal st As String) As String
         Dim n As Integer
-        Dim i, n1, n2 As Integer
+        Dim n1, n2 As Integer
         Dim st1, st2, st3 As String
         st3 = ""
 
@@ -712,7 +712,6 @@ Module ModReadLight
     Public Function change_colon(ByVal st As String) As String
 
         Dim n As Integer
-        Dim st2 As String
 
         n = InStr(1, st, ":  ", CompareMethod.Binary)
         Do While n > 0
@@ -896,9 +895,7 @@ Module ModReadLight
         Dim i, nwd, n, nc, nmax2, nsd As Integer
         Dim imax, ss1, ss2 As Integer
         Dim st1, st2 As String
-        Dim dummy(0) As Integer
-        Dim np2, keyind As Integer
-        Dim s_flag As Integer
+        Dim keyind As Integer
         Dim stno_pnt(), stlist_pnt() As Integer
 
         On Error GoTo err_
@@ -1039,15 +1036,10 @@ err_:
     ''' </summary>
     Public Function read_idic_light() As Integer
         Dim keyind, nid, n, nc, nmax2, imax As Integer
-        Dim np2 As Integer
-        Dim st1, st2, st3 As String
+        Dim st1, st3 As String
         Dim stno_pnt(), stlist_pnt() As Integer
-        Dim dummy(0) As Integer
-        Dim s_flag As Integer
 
-        Dim idicstringp(2, G_INITIDIC) As String
         Dim ns1 As Integer
-        Dim flag As Boolean
         On Error GoTo err_
 
         ' Uses dic_csize, so read_wdic_light must run first; at most 11 idiom words fit beside the
@@ -1205,8 +1197,6 @@ err_:
 
     End Function
     Public Function read_defdiff_light() As Integer
-        Dim n2 As Integer
-        Dim st1, st2, st3 As String
 
 
         On Error GoTo err_
@@ -1226,7 +1216,6 @@ err_:
 
     End Function
     Public Function read_deffreq_light() As Integer
-        Dim n2, nf, fn As Integer
 
 
         On Error GoTo err_
@@ -1717,16 +1706,10 @@ chk_out:
     ''' other non-blank lines get pcalc 1. Returns 0, or 1 with g_message set.
     ''' </summary>
     Public Function separate_paragraph(ByVal st As String) As Integer
-        Dim ss, ns As Integer
-        Dim dummy(0) As Integer
-        Dim sign As Boolean
-        Dim iflag, n, n1, n2, np1 As Integer
-        Dim s_flag1, s_flag2, st_flag As Integer
-        Dim wori As Integer
-        Dim nl, ns1 As Integer
-        Dim nst As Integer
-        Dim st1, st2, st3, st4 As String
-        Dim a, b, s As Double
+        Dim ns As Integer
+        Dim iflag, n, np1 As Integer
+        Dim st2, st3 As String
+        Dim a As Double
 
 
         On Error GoTo err_
@@ -1839,7 +1822,6 @@ err_:
     Public Function check_sentence(ByVal st As String, ByRef ns As Integer) As Integer
         Dim n As Integer
         Dim n1, n2, n3, n4 As Integer
-        Dim dummy(0) As Integer
         Dim st3 As String
         Dim st2 As String
         Dim nn(6), snn, eflag As Integer
@@ -1960,7 +1942,6 @@ err_:
         Dim nsp, nsp1 As Integer
         Dim n, n1 As Integer
         Dim st2 As String
-        Dim s As Double
         On Error GoTo err_
 
         ReDim sgrade(G_MAXSENTENCE)
@@ -2115,12 +2096,9 @@ err_:
     End Function
 
     Public Function org_trans() As Integer
-        Dim i, nsent, n, nw, nc, imax As Integer
+        Dim nsent, n, nw As Integer
         Dim nsp As Integer
-        Dim dummy(0) As Integer
-        Dim n_flag As Integer
-        Dim ka, pnt As String
-        Dim sno, ss As Integer
+        Dim sno As Integer
 
         On Error GoTo err_
 
@@ -2173,12 +2151,10 @@ err_:
     ''' and the difficulty set before lookup stays.
     ''' </summary>
     Public Function set_org(ByVal p As Integer, ByVal q As Integer) As Integer
-        Dim n, ns, nc, imax As Integer
-        Dim dummy(0) As Integer
+        Dim n, nc As Integer
         Dim n_flag As Integer
-        Dim ka, pnt As String
+        Dim pnt As String
         Dim stno_pnt, stmin_pnt, stmax_pnt As Integer
-        Dim s_flag As Integer
 
         On Error GoTo err_
 
@@ -2303,11 +2279,8 @@ err_:
     ''' separated by commas.
     ''' </summary>
     Public Function chk_idiom() As Integer
-        Dim m, n, nsp, ns, nw, ninc, n2, nc, n3 As Integer
-        Dim st1 As String
-        Dim dummy(0) As Integer
-        Dim s_flag As Integer
-        Dim ninc1, nincf, ninc2, stno_pnt, stmin_pnt, stmax_pnt As Integer
+        Dim n, nsp, ns, nw, ninc, n2, n3 As Integer
+        Dim ninc1, nincf, stno_pnt, stmin_pnt, stmax_pnt As Integer
         Dim stno_pnt2, stmin_pnt1, stmax_pnt1 As Integer
         Dim stmin_pnt2, stmax_pnt2 As Integer
         On Error GoTo err_
@@ -2436,10 +2409,8 @@ err_:
     ''' separately, commas are dropped and one final ".", "?" or "!" is removed first.
     ''' </summary>
     Public Function set_sylldiff() As Integer
-        Dim n, nsp, nw, cflag, pc As Integer
+        Dim n, nsp As Integer
         Dim st1, st2 As String
-        Dim s_flag As Integer
-        Dim ss As Integer
 
         On Error GoTo err_
 

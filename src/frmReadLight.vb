@@ -440,7 +440,6 @@ Err_:
     Private Function set_histogram() As Integer
 
         Dim i As Integer
-        Dim div As Integer
         Dim lleft As Double
 
         On Error GoTo Err_

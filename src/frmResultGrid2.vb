@@ -209,7 +209,7 @@ gref:
 		Dim lastIndex As Integer
 		
 		Dim startX, startY, endX, endY As Integer
-        Dim calc_startX As Integer, calc_startY As Integer, calc_endX As Integer, calc_endY As Integer
+        Dim calc_startX As Integer, calc_startY As Integer
 		
 		Dim value As String
 		Dim rowText As String

@@ -130,7 +130,7 @@ L0:
         Loop
         ival = norm
 
-        Dim rt, rt2 As Double
+        Dim rt As Double
         rt = 0.0
         For i = 0 To col - 1
             rt = rt + x0(i) ^ 2
@@ -162,7 +162,7 @@ L0:
             Exit Function
         End If
 
-        Dim amat(col - 1, col - 1), small, sum, theta, t, c, s As Double
+        Dim amat(col - 1, col - 1), small, sum, t, c, s As Double
         Dim cc, d0, d1, d2, bb, L, u1, u2 As Double
         Dim i, j, mx, my, mm, nn As Integer
         Dim ifl1 As Integer
@@ -283,7 +283,7 @@ L0:
         Dim tempv() As Double
         ReDim tempv(col - 1)
         Dim i, j, k As Integer
-        Dim temp, temp1 As Double
+        Dim temp As Double
         sum = 0.0
         For i = 0 To col - 1
             For k = 0 To col - 1
@@ -346,12 +346,12 @@ L0:
         On Error GoTo L0
 
         Dim bmat(,) As Double
-        Dim small, sum, det As Double
+        Dim small, sum As Double
         Dim sing_flag As Integer
         Dim tempv() As Double
         ReDim tempv(col - 1)
         Dim i, j, k, maxrow As Integer
-        Dim temp, temp1, temp2 As Double
+        Dim temp As Double
         ReDim bmat(col - 1, col - 1)
 
         ' revmat starts as the identity and receives every row operation applied to bmat, so it
@@ -486,7 +486,7 @@ L0:
     '標準正規分布の正確な計算法(累積分布関数計算法)
     Public Function pnorm_dist(ByRef u As Double) As Double
         On Error GoTo L0
-        Dim b0, b1, b2, b3, b4, b5, b6 As Double
+        Dim b0, b1, b2, b3, b4, b5 As Double
         Dim x, tt As Double
         b0 = 0.049867347
         b1 = 0.0211410061
@@ -561,8 +561,8 @@ L0:
     ByRef chi2 As Double) As Double
         On Error GoTo L0
         If df <= 0 Or chi2 < 0 Then GoTo L0
-        Dim i, j, mx As Integer
-        Dim sum1, sum2, sum3, sum4, tt, dff As Double
+        Dim i, j As Integer
+        Dim sum1, sum2, sum4, tt, dff As Double
         ' Upper-tail probability. For even df it is exp(-chi2/2) times the sum of (chi2/2)^k / k!
         ' for k = 0 .. df/2 - 1. sum2 is 2·4·…·i, so chi2^(i/2)/sum2 equals (chi2/2)^(i/2)/(i/2)!.
         ' df = 2 gives exp(-chi2/2).
@@ -735,7 +735,7 @@ L1:
         If al < 0.0 Or al > 1.0 Or df1 <= 0 Or df2 <= 0 Then GoTo L0
         ' When both df exceed 30, a cube-root normal approximation is used; 0.2222… is 2/9.
         If df1 > 30 And df2 > 30 Then
-            Dim a1, a2, b, c, d, e, f, u1 As Double
+            Dim a1, a2, b, c, d, e, u1 As Double
             a1 = 0.2222222222222222 / v1
             a2 = 0.2222222222222222 / v2
             u1 = vnorm_dist(al)
@@ -776,7 +776,7 @@ L0:
         On Error GoTo L1
         If df < 1 Then GoTo L1
         Dim df1, df2 As Integer
-        Dim a, pf As Double
+        Dim pf As Double
         df1 = 1
         df2 = df
         ' t squared is F with 1 and df degrees of freedom. Halving its tail gives the one-sided
@@ -1016,7 +1016,7 @@ L0:
         Dim B(n - 1) As Double
         Dim C0() As Double
         Dim ifl As Integer
-        Dim sum1, sum2, mu1, mu2, g1, m1, n1, m2, m3, m4 As Double
+        Dim sum1, sum2, mu1, mu2, g1, m1, m2 As Double
         ReDim C0(n - 1)
         If n <= 1 Then GoTo L1
         sum1 = 0.0
@@ -1157,7 +1157,7 @@ L0:
     'quicksort
     Public Function quick_sort(ByRef first As Integer, ByRef last As Integer, ByRef a() As Double) As Integer
         On Error GoTo L1
-        Dim i, j, orginal_index, final_index, ifl As Integer
+        Dim orginal_index, final_index, ifl As Integer
         Dim x, y As Double
         orginal_index = first
         final_index = last
@@ -1301,7 +1301,7 @@ L1:
     'mode=1 repdecimal :小数点第1位,2位,3位,4位,5位,6位　の式を求める
     Public Function repdecimal(ByRef var As Object) As String
         On Error GoTo L0
-        Dim i, var1 As Object
+        Dim var1 As Object
         ' This comparison runs before IsNumeric. A value that cannot be compared raises, and the
         ' handler also returns "".
         If var >= 0 Then
@@ -1588,7 +1588,7 @@ L0:
 
     Public Function valexp2(i As Object, ByRef a As String) As Double
         Dim data1, data2 As Double
-        Dim b, c, d As String
+        Dim b, c As String
         Dim j, k As Integer
         Dim flg As Boolean
         On Error GoTo L0
@@ -1712,7 +1712,7 @@ L0:
 
     '二項演算の+is-を+,-,*,/,^,(,)の前に"0"を挿入する
     Public Function add0(ByRef st As String) As String
-        Dim st1, st2 As String
+        Dim st1 As String
         Dim i As Integer
         On Error GoTo L0
         st1 = st
@@ -1833,7 +1833,7 @@ L0:
     ByRef data(,) As Double) As Double
         On Error GoTo L0
         Dim i, j As Integer
-        Dim vcov, csum, usum, mu(), sig2(), p1 As Double
+        Dim vcov, mu(), sig2(), p1 As Double
         ReDim mu(1)
         ReDim sig2(1)
         ' Moments divide by n, not n - 1, and the factor cancels in the ratio, giving a
@@ -1859,7 +1859,6 @@ L0:
 
     '定義語のセット
     Public Sub set_defword()
-        Dim i As Integer
         ' Must run before chk_defword. Until then ndword is 0 and every word counts as not
         ' reserved.
         ndword = 18
@@ -2028,8 +2027,8 @@ L0:
     ByVal spar() As String, _
     ByVal vpar() As Double) As String
         Dim j, pos As Integer
-        Dim pos2, st2 As String
-        Dim dst, drp As String
+        Dim pos2 As String
+        Dim drp As String
         ' The leading space lets the first token match " name ". A token matches only when a space
         ' follows it, which invPorland output has after every token. The search resumes after the
         ' inserted value. Example: "X 1 + " with X = 2 gives "2 1 + ".
