@@ -94,19 +94,17 @@ Module ModAnalysis
         LenGB = itt
     End Function
     Function DelSpace(ByRef st As String) As String
-        Dim x As String, iSlash, iSlashst As Integer
+        Dim n As Integer
 
         DelSpace = ""
 
         On Error GoTo error_exit
-        x = " "
-        iSlash = 1
-        iSlashst = InStr(iSlash, st, x)
-        Do While iSlashst > 0
+        n = InStr(1, st, " ")
+        Do While n > 0
             ' st is ByRef, so the caller's string also loses its spaces, e.g. "a b c" becomes
             ' "abc".
-            st = Left(st, iSlashst - 1) & Right(st, Len(st) - iSlashst)
-            iSlashst = InStr(iSlash, st, x)
+            st = Left(st, n - 1) & Right(st, Len(st) - n)
+            n = InStr(1, st, " ")
         Loop
 
         DelSpace = st

@@ -892,7 +892,7 @@ Module ModReadLight
     ''' Returns 0, or 1 with g_message set.
     ''' </summary>
     Public Function read_wdic_light() As Integer
-        Dim i, nwd, n, nc, nmax2, nsd As Integer
+        Dim nwd, n, nc, nmax2, nsd As Integer
         Dim imax, ss1, ss2 As Integer
         Dim st1, st2 As String
         Dim keyind As Integer
@@ -921,8 +921,7 @@ Module ModReadLight
         nwd = 0
         nsd = 0
 
-        i = 0
-        For n = i To g_maxwdicstring - 1
+        For n = 0 To g_maxwdicstring - 1
             st1 = LCase(wdicstring(n))
             nc = 0
             If st1 = "" Or SLeft(st1, 1) = "#" Then GoTo no_regist
@@ -1902,7 +1901,6 @@ Line_re:
             End If
             n = 0
             For snn = 0 To g_maxabbdic - 1
-                st2 = del_topquote(st3)
                 If g_abbdic(snn) = LCase(del_topquote(st3)) Then
                     n = 1
                     Exit For
@@ -2613,10 +2611,9 @@ err_:
 
 ' On error returns an empty string and sets g_message.
 err_:
-        Dim ks As String = ""
 
         g_message = "数式評価に問題があります。(set_exp2)"
-        Return ks
+        Return ""
 
     End Function
 End Module

@@ -490,44 +490,36 @@ ErrorHandler:
             ' With missing values ignored, only the key column must be present (mode 4). Otherwise
             ' whole rows must be complete (mode 1).
             If gs_missing = MISSINGDATA_IGNORE Or gs_missing = MISSINGDATA_REIGNORE Then
-                stmp = 4
-                stmp = stat_setdata(stmp)
+                stmp = stat_setdata(4)
             Else
-                stmp = 1
-                stmp = stat_setdata(stmp)
+                stmp = stat_setdata(1)
             End If
             If stmp = FUNCTION_ERR Then GoTo failed
             stmp = stat_resetdata()
             If stmp = FUNCTION_ERR Then GoTo failed
         ElseIf mode = STORED_ONLY Then
             If gs_missing = MISSINGDATA_NORMAL Or gs_missing = MISSINGDATA_IGNORE Then
-                stmp = 1
-                stmp = stat_setdata(stmp)
+                stmp = stat_setdata(1)
             ElseIf gs_missing = MISSINGDATA_REIGNORE Then
-                stmp = 2
-                stmp = stat_setdata(stmp)
+                stmp = stat_setdata(2)
             End If
             If stmp = FUNCTION_ERR Then GoTo failed
         ElseIf mode = STORED_FILL Then
             If gs_missing = MISSINGDATA_NORMAL Then
-                stmp = 1
-                stmp = stat_setdata(stmp)
+                stmp = stat_setdata(1)
             ElseIf gs_missing = MISSINGDATA_REIGNORE Or gs_missing = MISSINGDATA_IGNORE Then
-                stmp = 2
-                stmp = stat_setdata(stmp)
+                stmp = stat_setdata(2)
             End If
             If stmp = FUNCTION_ERR Then GoTo failed
         ElseIf mode = STORED_ALL Then
             ' This overwrites the shared missing-data setting, and it stays changed for later
             ' calls.
             gs_missing = MISSINGDATA_IGNORE
-            stmp = 1
-            stmp = stat_setdata(stmp)
+            stmp = stat_setdata(1)
             If stmp = FUNCTION_ERR Then GoTo failed
         ElseIf mode = STORED_AVERAGE_ROW Then
             gs_missing = MISSINGDATA_IGNORE
-            stmp = 1
-            stmp = stat_setdata(stmp)
+            stmp = stat_setdata(1)
             If stmp = FUNCTION_ERR Then GoTo failed
             'Primary data を変換する。
             For i = 0 To gs_recnumber(0) - 1
@@ -556,12 +548,10 @@ ErrorHandler:
             End If
         ElseIf mode = STATISTIC_MODE Then
             ' Mode 3 keeps row positions, with blanks where values are missing.
-            stmp = 3
-            stmp = stat_setdata(stmp)
+            stmp = stat_setdata(3)
             If stmp = FUNCTION_ERR Then GoTo failed
         ElseIf mode = STATISTIC_RESET Then
-            stmp = 3
-            stmp = stat_setdata(stmp)
+            stmp = stat_setdata(3)
             If stmp = FUNCTION_ERR Then GoTo failed
             stmp = stat_resetdata()
             If stmp = FUNCTION_ERR Then GoTo failed

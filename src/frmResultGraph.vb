@@ -362,11 +362,7 @@ frmResultGraph_Resize_Error:
 		Dim Br As System.Drawing.Brush = New System.Drawing.SolidBrush(System.Drawing.Color.White)
 		gimage.FillRectangle(Br, 0, 0, pctGraph.Width, pctGraph.Height)
 		Br.Dispose()
-		Dim nstat As Integer
-		nstat = disp_histgram()
-		If nstat = 1 Then
-		Else
-		End If
+		disp_histgram()
 		' The bitmap's Graphics is released once drawn; the PictureBox owns e.Graphics.
 		If Not gimage Is e.Graphics Then gimage.Dispose()
 

@@ -2028,7 +2028,6 @@ L0:
     ByVal vpar() As Double) As String
         Dim j, pos As Integer
         Dim pos2 As String
-        Dim drp As String
         ' The leading space lets the first token match " name ". A token matches only when a space
         ' follows it, which invPorland output has after every token. The search resumes after the
         ' inserted value. Example: "X 1 + " with X = 2 gives "2 1 + ".
@@ -2037,8 +2036,7 @@ L0:
             pos2 = " " & spar(j) & " "
             pos = InStr(1, st, pos2)
             Do While pos > 0
-                drp = SLeft(st, pos - 1) & " " & Format(vpar(j)) & " " & SRight(st, Len(st) - pos - Len(pos2) + 1)
-                st = drp
+                st = SLeft(st, pos - 1) & " " & Format(vpar(j)) & " " & SRight(st, Len(st) - pos - Len(pos2) + 1)
                 pos = _
                 InStr(pos + Len(Format(vpar(j))) + 1, st, pos2)
             Loop
