@@ -164,7 +164,7 @@ error_exit:
     ''' </summary>
     Function ibubble_sort(ByRef no As Integer, ByRef a() As Integer, ByRef b() As Integer, ByRef mode As Integer) As Integer
         Dim wrk, tmp, i, j As Integer
-        Dim std1 As Boolean
+        Dim cflag As Boolean
         ibubble_sort = 0
         On Error GoTo error_exit
 
@@ -181,11 +181,11 @@ error_exit:
             j = -1
             For wrk = 1 To i
                 If mode = 0 Then
-                    std1 = (a(wrk - 1) > a(wrk))
+                    cflag = (a(wrk - 1) > a(wrk))
                 Else
-                    std1 = (a(wrk - 1) < a(wrk))
+                    cflag = (a(wrk - 1) < a(wrk))
                 End If
-                If std1 Then
+                If cflag Then
                     j = wrk - 1
 
                     tmp = a(j)

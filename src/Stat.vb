@@ -573,8 +573,8 @@ ErrorHandler:
 
         ReDim gs_prim(gs_varnumber)
 
-        Dim obs As Double
-        Dim obs2 As Double
+        Dim dmax As Double
+        Dim dmin As Double
         Dim i As Integer
         Dim j As Integer
         Dim rt As Integer
@@ -600,14 +600,14 @@ ErrorHandler:
             sum2 = 0.0
             For i = 0 To gs_recnumber(j) - 1
                 If i = 0 Then
-                    obs = gs_data(i, j)
-                    obs2 = gs_data(i, j)
+                    dmax = gs_data(i, j)
+                    dmin = gs_data(i, j)
                 Else
-                    If obs < gs_data(i, j) Then
-                        obs = gs_data(i, j)
+                    If dmax < gs_data(i, j) Then
+                        dmax = gs_data(i, j)
                     End If
-                    If obs2 > gs_data(i, j) Then
-                        obs2 = gs_data(i, j)
+                    If dmin > gs_data(i, j) Then
+                        dmin = gs_data(i, j)
                     End If
                 End If
                 sum = sum + gs_data(i, j)
@@ -656,11 +656,11 @@ ErrorHandler:
                 kurt = sum2 / no
             End If
             gs_prim(j).no = no    'data number
-            gs_prim(j).max = obs    'maximum data value
-            gs_prim(j).min = obs2    'minimum data value
+            gs_prim(j).max = dmax    'maximum data value
+            gs_prim(j).min = dmin    'minimum data value
             gs_prim(j).mean = med    'average
             gs_prim(j).median = median  'median
-            gs_prim(j).range = obs - obs2    'range
+            gs_prim(j).range = dmax - dmin    'range
             gs_prim(j).var1 = var2        '分散
             gs_prim(j).var2 = var         'UB 分散（不偏推定量）
             gs_prim(j).std1 = std        '標準偏差

@@ -425,21 +425,21 @@ gref:
 
         Dim col, row As Integer
         Dim urec As String
-        Dim g_savedrs0 As String
+        Dim stfile As String
 
         On Error GoTo gref
 
         SaveFileDialog1.Filter = "テキストファイル(*.txt)|*.txt|すべてのファイル(*.*)|*.*"
 
         If SaveFileDialog1.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-            g_savedrs0 = SaveFileDialog1.FileName
+            stfile = SaveFileDialog1.FileName
         Else
             Exit Sub
         End If
 
-        If g_savedrs0 <> "" Then
+        If stfile <> "" Then
 
-            FileOpen(1, g_savedrs0, OpenMode.Output)
+            FileOpen(1, stfile, OpenMode.Output)
 
             ' Two count lines come first, then rows + 1 lines of raw data including the header row
             ' and column, then two blank lines.
@@ -472,7 +472,7 @@ gref:
 ' could not be written.
 gref:
         FileClose(1)
-        MsgBox(g_savedrs0 + "に書き込めません", MsgBoxStyle.Exclamation)
+        MsgBox(stfile + "に書き込めません", MsgBoxStyle.Exclamation)
 
     End Sub
 

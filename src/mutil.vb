@@ -1157,36 +1157,36 @@ L0:
     'quicksort
     Public Function quick_sort(ByRef first As Integer, ByRef last As Integer, ByRef a() As Double) As Integer
         On Error GoTo L1
-        Dim orginal_index, final_index, ifl As Integer
+        Dim left_index, right_index, ifl As Integer
         Dim x, y As Double
-        orginal_index = first
-        final_index = last
+        left_index = first
+        right_index = last
         ' (first + last) / 2 is a Double, and the index conversion rounds to the nearest even
         ' integer, so 0 and 3 give 1.5 and pick a(2). The pivot always lies inside first..last,
         ' which stops both inner scans.
         x = a((first + last) / 2)
         Do
-            While a(orginal_index) < x
-                orginal_index = orginal_index + 1
+            While a(left_index) < x
+                left_index = left_index + 1
             End While
-            While x < a(final_index)
-                final_index = final_index - 1
+            While x < a(right_index)
+                right_index = right_index - 1
             End While
-            If orginal_index >= final_index Then Exit Do
-            y = a(orginal_index)
-            a(orginal_index) = a(final_index)
-            a(final_index) = y
-            orginal_index = orginal_index + 1
-            final_index = final_index - 1
+            If left_index >= right_index Then Exit Do
+            y = a(left_index)
+            a(left_index) = a(right_index)
+            a(right_index) = y
+            left_index = left_index + 1
+            right_index = right_index - 1
         Loop
         ' Returns 0 on success and 1 after any error. A failing recursive call makes its caller
         ' fail too. Sorting is ascending and in place.
-        If first < orginal_index - 1 Then
-            ifl = quick_sort(first, orginal_index - 1, a)
+        If first < left_index - 1 Then
+            ifl = quick_sort(first, left_index - 1, a)
             If (ifl = 1) Then GoTo L1
         End If
-        If final_index + 1 < last Then
-            ifl = quick_sort(final_index + 1, last, a)
+        If right_index + 1 < last Then
+            ifl = quick_sort(right_index + 1, last, a)
             If (ifl = 1) Then GoTo L1
         End If
         quick_sort = 0
@@ -2027,18 +2027,18 @@ L0:
     ByVal spar() As String, _
     ByVal vpar() As Double) As String
         Dim j, pos As Integer
-        Dim pos2 As String
+        Dim token As String
         ' The leading space lets the first token match " name ". A token matches only when a space
         ' follows it, which invPorland output has after every token. The search resumes after the
         ' inserted value. Example: "X 1 + " with X = 2 gives "2 1 + ".
         st = " " & st
         For j = 0 To npar - 1
-            pos2 = " " & spar(j) & " "
-            pos = InStr(1, st, pos2)
+            token = " " & spar(j) & " "
+            pos = InStr(1, st, token)
             Do While pos > 0
-                st = SLeft(st, pos - 1) & " " & Format(vpar(j)) & " " & SRight(st, Len(st) - pos - Len(pos2) + 1)
+                st = SLeft(st, pos - 1) & " " & Format(vpar(j)) & " " & SRight(st, Len(st) - pos - Len(token) + 1)
                 pos = _
-                InStr(pos + Len(Format(vpar(j))) + 1, st, pos2)
+                InStr(pos + Len(Format(vpar(j))) + 1, st, token)
             Loop
         Next j
         st = SRight(st, Len(st) - 1)     '一番左のスペースをトリム
