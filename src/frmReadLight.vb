@@ -675,8 +675,8 @@ Err_:
         Dim st2 As String
         Dim ccf As String
         Dim obs As Integer
-        Dim pname6() As String
-        Dim pval6() As Double
+        Dim pname() As String
+        Dim pval() As Double
         Dim s_my As Double
         Dim s_f As Double
         Dim s_fk As Double
@@ -684,18 +684,18 @@ Err_:
         ReDim myval(g_nsent - 1)
 
         ccf = g_txteval2
-        ReDim pname6(0)
-        ReDim pval6(0)
-        pname6(0) = "DIFF"
+        ReDim pname(0)
+        ReDim pval(0)
+        pname(0) = "DIFF"
         ccf = set_exp2(ccf)
 
         st2 = ccf
         ' Every sentence's raw score is put in place of DIFF in the g_txteval2 expression, giving
         ' the value shown as Diff.
         For i = 0 To g_nsent - 1
-            pval6(0) = myeval(i)
+            pval(0) = myeval(i)
 
-            ccf = set_param(st2, 1, pname6, pval6)
+            ccf = set_param(st2, 1, pname, pval)
             myval(i) = valexp2(0, ccf)
 
         Next i
