@@ -285,12 +285,9 @@ disp_error:
 	Private Function gtextwidth(ByVal st As String, ByVal fs As Double) As Double
 		Dim mfont As New System.Drawing.Font("ＭＳ ゴシック", CSng(fs))
 		Dim c As Integer
-		Dim amed As Double
 		c = LenGB(st)
-		amed = c * mfont.Height / 2
+		gtextwidth = c * mfont.Height / 2
 		mfont.Dispose()
-
-		gtextwidth = amed
 	End Function
 	Private Sub frmResultGraph_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 		On Error GoTo frmResultGraph_Load_Error
